@@ -35,7 +35,7 @@ Public Class Preferences
 
                 ' Stored as text, a semicolon, then the caret position, e.g. "nop" with the caret
                 ' at 3 gives "nop;3".
-                IO.File.WriteAllText(new_z80, Form1.rtbcode.Text & ";" & Form1.rtbcode.SelectionStart.ToString())
+                IO.File.WriteAllText(new_z80, _form1.rtbcode.Text & ";" & _form1.rtbcode.SelectionStart.ToString())
 
             Catch fnf As Exception
                 MsgBox("Error Writing File")

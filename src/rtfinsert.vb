@@ -177,7 +177,7 @@ Module rtfinsert
             ElseIf del Then
                 getpositionsdel(text, rtf, selectionstart)
             Else
-                Dim parexp As String = "\par" & vbCr
+                Dim parexp As String = "\par" & vbLf
                 If selectionstart > 0 Then
                     Dim parcount As Integer = 0
                     ' InStrRev gives the 1-based position of the line feed, which equals the
@@ -194,7 +194,7 @@ Module rtfinsert
                     textend = InStr(selectionstart + 1, text, vbLf) - 1
                     selectionstartinline = selectionstart - textstart
                     startposrtf = InStr(rtf, "\fs")
-                    ' The markup of line n starts after the n-th "\par" plus CR following the
+                    ' The markup of line n starts after the n-th "\par" plus line feed following the
                     ' first \fs.
                     For i As Integer = 0 To parcount - 1
                         startposrtf = InStr(startposrtf + 1, rtf, parexp)
@@ -224,7 +224,7 @@ Module rtfinsert
             End If
         End Sub
         Public Sub getpositionsback(ByRef text As String, ByRef rtf As String, ByRef selectionstart As Integer)
-            Dim parexp As String = "\par" & vbCr
+            Dim parexp As String = "\par" & vbLf
             If selectionstart > 0 Then
                 Dim parcount As Integer = 0
                 Dim textpointer As Integer = InStrRev(text, vbLf, selectionstart)
@@ -278,7 +278,7 @@ Module rtfinsert
             End If
         End Sub
         Public Sub getpositionsdel(ByRef text As String, ByRef rtf As String, ByRef selectionstart As Integer)
-            Dim parexp As String = "\par" & vbCr
+            Dim parexp As String = "\par" & vbLf
 
             If selectionstart > 0 Then
                 Dim parcount As Integer = 0
