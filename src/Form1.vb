@@ -12,7 +12,7 @@ Public Class Form1
     Public txt As String = ""
 
     ''' <summary>
-    ''' The lines that define a manifest constant, once for each such line in the text.
+    ''' The lines that define a manifest constant.
     ''' </summary>
     Public deflines As New List(Of String)
 
@@ -171,17 +171,16 @@ Public Class Form1
             If m.Success Then
                 Dim def As String = line.Split(";"c)(0)
                 Dim constant As New ctrl(m.Groups(1).Value & m.Groups(2).Value, def, types.manconstID, def)
-                If addtocol(ctrls, constant) Then deflines.Add(line)
+                If addtocol(ctrls, constant) AndAlso Not deflines.Contains(line) Then deflines.Add(line)
             End If
         Next
     End Sub
 
     ''' <summary>
-    ''' Forgets the manifest constant that line defined, unless another such line is still there.
+    ''' Forgets the manifest constant that line defined.
     ''' </summary>
     Public Sub defremover(ByVal line As String)
         deflines.Remove(line)
-        If deflines.Contains(line) Then Exit Sub
         Dim m As Match = Regex.Match(line, defpattern, RegexOptions.IgnoreCase)
         If m.Success Then
             removefromcol(ctrls, New ctrl(m.Groups(1).Value & m.Groups(2).Value, "", types.manconstID))

@@ -16,6 +16,31 @@ Public Class RTBdoublebuff
     End Sub
 
     ''' <summary>
+    ''' Mono's setter can leave a stale selection behind; this one keeps the selection's length.
+    ''' </summary>
+    Public Shadows Property SelectionStart As Integer
+        Get
+            Return MyBase.SelectionStart
+        End Get
+        Set(value As Integer)
+            [Select](value, SelectionLength)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Mono's SelectionLength counts each line break in the selection twice; this one counts the
+    ''' selected characters as Text and SelectionStart do.
+    ''' </summary>
+    Public Shadows Property SelectionLength As Integer
+        Get
+            Return SelectedText.Length
+        End Get
+        Set(value As Integer)
+            [Select](SelectionStart, value)
+        End Set
+    End Property
+
+    ''' <summary>
     ''' The RTF colour table of colors: the empty entry 0 for the plain colour, then each colour at
     ''' its number.
     ''' </summary>
