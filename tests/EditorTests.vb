@@ -140,4 +140,28 @@ Public Class EditorTests
         Assert.Equal("a,5 ;", f.rtbcode.Text)
         Assert.Equal(0, f.rtbcode.SelectionStart)
     End Sub
+
+    <Fact>
+    Public Sub UndoBringsBackTextColoursSelectionAndConstants()
+        Dim f = NewEditor()
+        Type(f, "FOO .equ 3" & vbCr & "ld a,FOO")
+        f.rtbcode.Select(0, 11)
+        Press(f, Keys.Delete)
+        Assert.Empty(f.deflines)
+        f.UndoToolStripMenuItem.PerformClick()
+        Assert.Equal("FOO .equ 3" & vbLf & "ld a,FOO", f.rtbcode.Text)
+        Assert.Equal(0, f.rtbcode.SelectionStart)
+        Assert.Equal(11, f.rtbcode.SelectionLength)
+        Assert.Equal(Colour(f, "man"), ColorAt(f, 16))
+        Assert.Equal(Colour(f, "instr"), ColorAt(f, 11))
+        Assert.Contains("FOO .equ 3", f.deflines)
+        Assert.Equal(f.rtbcode.Text, f.txt)
+        ' The typed letters are one step, the Enter before them another.
+        f.rtbcode.Select(f.rtbcode.TextLength, 0)
+        Type(f, vbCr & "nop")
+        f.UndoToolStripMenuItem.PerformClick()
+        Assert.Equal("FOO .equ 3" & vbLf & "ld a,FOO" & vbLf, f.rtbcode.Text)
+        f.UndoToolStripMenuItem.PerformClick()
+        Assert.Equal("FOO .equ 3" & vbLf & "ld a,FOO", f.rtbcode.Text)
+    End Sub
 End Class
