@@ -167,11 +167,6 @@ Module rtfinsert
         Public Sub getpositions(ByRef text As String, ByRef rtf As String,
                                 ByRef selectionstart As Integer, enter As Boolean, backspace As Boolean,
                                 del As Boolean)
-            ' rtf is ByRef, so the caller's string also loses every \fs24. All positions below
-            ' index that rewritten string, so callers must slice the same copy.
-            If InStr(rtf, "\fs24") > 0 Then
-                rtf = Regex.Replace(rtf, "\\fs24", "\fs")
-            End If
             If backspace Then
                 getpositionsback(text, rtf, selectionstart)
             ElseIf del Then
