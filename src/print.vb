@@ -164,17 +164,31 @@ Public Class printdocumentrtb
 
         Dim sellen As Integer = rtb.SelectionLength
 
+        ' Each character goes after the one before it on its line, from the margins on.
+        Dim x As Single = e.MarginBounds.Left
+        Dim y As Single = e.MarginBounds.Top
+        Dim fmt As New StringFormat(StringFormat.GenericTypographic)
+        fmt.FormatFlags = fmt.FormatFlags Or StringFormatFlags.MeasureTrailingSpaces
+
         rtb.SelectionLength = 1
 
         For i = 0 To rtb.TextLength - 1
 
             rtb.SelectionStart = i
 
-            e.Graphics.DrawString(rtb.Text(i), rtb.SelectionFont, Brushes.Black, 0, 0)
+            If rtb.Text(i) = vbLf Then
+                x = e.MarginBounds.Left
+                y += f.GetHeight(e.Graphics)
+                Continue For
+            End If
+
+            e.Graphics.DrawString(rtb.Text(i), rtb.SelectionFont, Brushes.Black, x, y, fmt)
+
+            x += e.Graphics.MeasureString(rtb.Text(i), rtb.SelectionFont, 0, fmt).Width
 
         Next
 
-        f.Dispose()
+        rtb.Select(selstart, sellen)
 
         e.HasMorePages = False
 
