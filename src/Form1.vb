@@ -30,9 +30,9 @@ Public Class Form1
     Private modified As Boolean
 
     ''' <summary>
-    ''' "NAME .equ value" or "#define NAME ...": the name is group 1 or 2.
+    ''' "NAME .equ value" or "#define NAME ...": the name is the group "name".
     ''' </summary>
-    Private Const defpattern As String = "^(?:#define\s+([^\s;]+)|([^\s:;]+):?\s+\.equ\s+[^\s;])"
+    Private Const defpattern As String = "^(?:#define\s+(?<name>[^\s;]+)|(?<name>[^\s:;]+):?\s+\.equ\s+[^\s;])"
     Private Const filter As String = "Z80 assembly (*.z80;*.asm)|*.z80;*.asm|All files (*.*)|*.*"
 
     Public Sub New()
@@ -170,7 +170,7 @@ Public Class Form1
             Dim m As Match = Regex.Match(line, defpattern, RegexOptions.IgnoreCase)
             If m.Success Then
                 Dim def As String = line.Split(";"c)(0)
-                Dim constant As New ctrl(m.Groups(1).Value & m.Groups(2).Value, def, types.manconstID, def)
+                Dim constant As New ctrl(m.Groups("name").Value, def, types.manconstID, def)
                 If addtocol(ctrls, constant) AndAlso Not deflines.Contains(line) Then deflines.Add(line)
             End If
         Next
@@ -183,7 +183,7 @@ Public Class Form1
         deflines.Remove(line)
         Dim m As Match = Regex.Match(line, defpattern, RegexOptions.IgnoreCase)
         If m.Success Then
-            removefromcol(ctrls, New ctrl(m.Groups(1).Value & m.Groups(2).Value, "", types.manconstID))
+            removefromcol(ctrls, New ctrl(m.Groups("name").Value, "", types.manconstID))
         End If
     End Sub
 
@@ -192,12 +192,10 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Records the RTF and selection from before a change. A run of changes of the same kind
-    ''' other than undotypes.others (typed letters, Backspace, Delete) is one step.
+    ''' Records the RTF and selection from before a change.
     ''' </summary>
     Public Sub undoadd(ByVal rtf As String, ByVal selectionstart As Integer, ByVal selectionlength As Integer,
                        Optional ByVal type As undotypes = undotypes.others)
-        If type <> undotypes.others AndAlso type = lastundo Then Exit Sub
         lastundo = type
         undolist.Push(New undoelement(rtf, type, selectionstart, selectionlength))
     End Sub
@@ -215,6 +213,10 @@ Public Class Form1
         modified = True
     End Sub
 
+    ''' <summary>
+    ''' Makes an edit from the keyboard undoable, then does it. A run of edits of the same kind
+    ''' other than undotypes.others (typed letters, Backspace, Delete) is one undo step.
+    ''' </summary>
     Private Sub edit(ByVal type As undotypes, ByVal text As String)
         If type = undotypes.others OrElse type <> lastundo Then
             undoadd(rtbcode.Rtf, rtbcode.SelectionStart, rtbcode.SelectionLength, type)

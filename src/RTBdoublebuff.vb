@@ -65,7 +65,8 @@ Public Class RTBdoublebuff
         Get
             Dim s As String = MyBase.Rtf
             If colors Is Nothing Then Return s
-            Dim table() As String = colortable.Split(";"c)
+            Dim ours As String = colortable
+            Dim table() As String = ours.Split(";"c)
             Dim tbl As Match = Regex.Match(s, "\{\\colortbl ?([^}]*)\}\n?")
             Dim map As New List(Of Integer)
             For Each entry As String In tbl.Groups(1).Value.Split(";"c)
@@ -73,7 +74,7 @@ Public Class RTBdoublebuff
             Next
             If tbl.Success Then s = s.Remove(tbl.Index, tbl.Length)
             Dim fonts As Match = Regex.Match(s, "\{\\fonttbl(\{[^}]*\})*\}\n?")
-            s = s.Insert(fonts.Index + fonts.Length, colortable & vbLf)
+            s = s.Insert(fonts.Index + fonts.Length, ours & vbLf)
             Dim cur As Integer = map(0)
             Return Regex.Replace(s, "\\\\|\\cf(\d+) ?|\\par\n|(\\fs\d+)((?:\\(?:b|i|ul|strike)(?![a-z]))*) ?",
                 Function(m As Match) As String

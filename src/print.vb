@@ -176,15 +176,17 @@ Public Class printdocumentrtb
 
             rtb.SelectionStart = i
 
-            If rtb.Text(i) = vbLf Then
+            Dim c As String = rtb.Text(i)
+
+            If c = vbLf Then
                 x = e.MarginBounds.Left
                 y += f.GetHeight(e.Graphics)
                 Continue For
             End If
 
-            e.Graphics.DrawString(rtb.Text(i), rtb.SelectionFont, Brushes.Black, x, y, fmt)
+            e.Graphics.DrawString(c, rtb.SelectionFont, Brushes.Black, x, y, fmt)
 
-            x += e.Graphics.MeasureString(rtb.Text(i), rtb.SelectionFont, 0, fmt).Width
+            x += e.Graphics.MeasureString(c, rtb.SelectionFont, 0, fmt).Width
 
         Next
 
