@@ -228,7 +228,7 @@ Module Module1
                 End If
                 Dim i As Integer = .SelectionStart
                 Dim sel As String
-                While i >= 0
+                While i >= 0 AndAlso .TextLength <> 0
                     sel = CType(.Text.Chars(i), String)
                     Select Case sel
                         Case Chr(Keys.Space), "(", ")", ",", Chr(Keys.Tab), Chr(Keys.LineFeed)

@@ -182,7 +182,7 @@ Module rtfinsert
                     textstart = textpointer
                     While textpointer > 0
                         parcount += 1
-                        textpointer = InStrRev(text, vbLf, textpointer - 1)
+                        textpointer = If(textpointer > 1, InStrRev(text, vbLf, textpointer - 1), 0)
                     End While
                     ' The 1-based position minus one is the 0-based index of the line feed that
                     ' ends the line. If there is none, the result is -1.
@@ -227,14 +227,14 @@ Module rtfinsert
                 'FINDS STUFF BEFORE
                 While textpointer > 0
                     parcount += 1
-                    textpointer = InStrRev(text, vbLf, textpointer - 1)
+                    textpointer = If(textpointer > 1, InStrRev(text, vbLf, textpointer - 1), 0)
                 End While
                 ' Backspace can join this line to the one above, so the region starts one line
                 ' earlier. Further down, endposrtf is pushed one more \par on so it covers both
                 ' lines.
                 Dim paramount As Integer = parcount
                 If paramount > 0 Then
-                    textpointer = InStrRev(text, vbLf, textstart - 1)
+                    textpointer = If(textstart > 1, InStrRev(text, vbLf, textstart - 1), 0)
                     textstart = textpointer
                     paramount -= 1
                 End If
@@ -281,7 +281,7 @@ Module rtfinsert
                 textstart = textpointer
                 While textpointer > 0
                     parcount += 1
-                    textpointer = InStrRev(text, vbLf, textpointer - 1)
+                    textpointer = If(textpointer > 1, InStrRev(text, vbLf, textpointer - 1), 0)
                 End While
                 textend = InStr(selectionstart + 1, text, vbLf) - 1
                 ' If the cursor sits on a line feed, Delete joins the next line, so the text end

@@ -105,6 +105,23 @@ Public Class EditorTests
     End Sub
 
     <Fact>
+    Public Sub AnEmptyFirstLineLeavesTheLinesBelowEditable()
+        Dim f = NewEditor()
+        Type(f, vbCr & "nop")
+        Assert.Equal(vbLf & "nop", f.rtbcode.Text)
+        Assert.Equal(4, f.rtbcode.SelectionStart)
+        Assert.Equal(Colour(f, "instr"), ColorAt(f, 1))
+        f.rtbcode.SelectionStart = 1
+        Press(f, Keys.Delete)
+        Assert.Equal(vbLf & "op", f.rtbcode.Text)
+        Assert.Equal(1, f.rtbcode.SelectionStart)
+        ' Backspace at the start of line 2 joins it to the empty line 1.
+        Press(f, Keys.Back)
+        Assert.Equal("op", f.rtbcode.Text)
+        Assert.Equal(0, f.rtbcode.SelectionStart)
+    End Sub
+
+    <Fact>
     Public Sub ManifestConstantIsColouredUntilItsLineGoes()
         Dim f = NewEditor()
         Type(f, "FOO .equ 3" & vbCr & "ld b,FOO")
@@ -131,7 +148,11 @@ Public Class EditorTests
     <Fact>
     Public Sub CtrlBackspaceAndCtrlDeleteRemoveAWord()
         Dim f = NewEditor()
+        ' In an empty editor there is no word to remove, and typing goes on.
+        Press(f, Keys.Control Or Keys.Back)
+        Assert.Equal("", f.rtbcode.Text)
         Type(f, "ld a,5 ; load")
+        Assert.Equal(Colour(f, "instr"), ColorAt(f, 0))
         Press(f, Keys.Control Or Keys.Back)
         Assert.Equal("ld a,5 ;", f.rtbcode.Text)
         Assert.Equal(8, f.rtbcode.SelectionStart)
