@@ -59,8 +59,9 @@ Public Class Find
             Else
                 If .rtbcode.SelectionStart < form1.rtbcode.TextLength - 2 Then
                     ' Offsets here are relative to the saved scope text and become absolute
-                    ' positions by adding iSel.
-                    j = InStr(.rtbcode.SelectionStart + 2 - iSel, sSel, tbfind.Text, CMP)
+                    ' positions by adding iSel. With the whole scope selected, the search starts
+                    ' at its first character.
+                    j = InStr(If(.rtbcode.SelectionStart = iSel AndAlso .rtbcode.SelectionLength = sSel.Length, 1, .rtbcode.SelectionStart + 2 - iSel), sSel, tbfind.Text, CMP)
                     If j Then
                         If j < iHig Then
                             .rtbcode.SelectionStart = j - 1 + iSel
@@ -81,6 +82,7 @@ Public Class Find
 
     End Sub
     Private Sub btrepall_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btrepall.Click
+        If tbfind.TextLength = 0 Then Exit Sub
         Dim iCount As Integer
 
         ' Paired with startredraw below. Every path between the two calls must reach it.
@@ -128,9 +130,10 @@ Public Class Find
 
             If cbcase.Checked Then CMP = CompareMethod.Binary Else CMP = CompareMethod.Text
 
-            ' loc is the 1-based position of the last match, and each search starts one character
-            ' after it in the already edited text. A match at 5 selects from index 4, and the next
-            ' search starts at 6. The loop ends when InStr returns 0.
+            ' loc ends up at the caret after the inserted replacement, and each search starts one
+            ' character after it, so a replacement that holds sFind is not searched again. A match
+            ' at 5 replaced by 3 characters makes the next search start at 8. The loop ends when
+            ' InStr returns 0.
             Do Until loc >= form1.rtbcode.TextLength + 1
                 loc = InStr(loc + 1, form1.rtbcode.Text, sFind, CMP)
                 If loc Then
@@ -138,6 +141,7 @@ Public Class Find
                     .rtbcode.SelectionStart = loc - 1
                     .rtbcode.SelectionLength = sFind.Length
                     .analysetext(tbrep.Text)
+                    loc = .rtbcode.SelectionStart
                 Else
                     Return (iCount)
                 End If
@@ -203,7 +207,13 @@ Public Class Find
             If .rtbcode.SelectedText.Equals(tbfind.Text, StringComparison.CurrentCultureIgnoreCase) Then
 
                 loc = .rtbcode.SelectionStart
+                Dim iLen As Integer = .rtbcode.TextLength
                 .analysetext(tbrep.Text)
+                ' In Selection the scope grows or shrinks with the replacement inside it.
+                If cbWhere.SelectedItem Is "Selection" Then
+                    iHig += .rtbcode.TextLength - iLen
+                    sSel = .rtbcode.Text.Substring(iSel, iHig - iSel)
+                End If
                 .rtbcode.SelectionStart = loc
                 .rtbcode.SelectionLength = tbrep.TextLength
                 ' Undo is recorded only if the RTF actually changed.

@@ -32,6 +32,12 @@ Public Class FindTests
         Assert.Equal(Colour(f, "instr"), ColorAt(f, 15))
         f.UndoToolStripMenuItem.PerformClick()
         Assert.Equal("ld a,1" & vbLf & "ld b,2" & vbLf & "ld c,3", f.rtbcode.Text)
+        ' A replacement that holds the found text is not searched again.
+        dialog.tbfind.Text = "c"
+        dialog.tbrep.Text = "bc"
+        dialog.btrepall.PerformClick()
+        Assert.Equal("ld a,1" & vbLf & "ld b,2" & vbLf & "ld bc,3", f.rtbcode.Text)
+        Assert.Equal("1 occurence replaced.", f.tsCompileinfo.Text)
         ' The one dialog is hidden, not closed, and shown again.
         dialog.Close()
         Assert.False(dialog.IsDisposed)
@@ -49,13 +55,25 @@ Public Class FindTests
         GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dialog, {EventArgs.Empty})
         dialog.tbfind.Text = "ld"
         dialog.tbrep.Text = "xor"
-        dialog.btrepall.PerformClick()
+        ' Replace starts at the scope's first match and follows the scope as it grows.
+        dialog.btRep.PerformClick()
+        Assert.Equal("ld a,1" & vbLf & "xor b,2" & vbLf & "ld c,3", f.rtbcode.Text)
+        dialog.btRep.PerformClick()
         Assert.Equal("ld a,1" & vbLf & "xor b,2" & vbLf & "xor c,3", f.rtbcode.Text)
+        dialog.btfind.PerformClick()
+        Assert.Equal("xor b,2" & vbLf & "xor c,3", f.rtbcode.SelectedText)
+        dialog.tbfind.Text = "xor"
+        dialog.tbrep.Text = "ld"
+        dialog.btrepall.PerformClick()
+        Assert.Equal("ld a,1" & vbLf & "ld b,2" & vbLf & "ld c,3", f.rtbcode.Text)
         Assert.Equal("2 occurences replaced.", f.tsCompileinfo.Text)
         ' An empty Find field does nothing.
         dialog.tbfind.Text = ""
         f.rtbcode.Select(0, 0)
         dialog.btfind.PerformClick()
         Assert.Equal(0, f.rtbcode.SelectionLength)
+        dialog.cbWhere.SelectedItem = "All"
+        dialog.btrepall.PerformClick()
+        Assert.Equal("ld a,1" & vbLf & "ld b,2" & vbLf & "ld c,3", f.rtbcode.Text)
     End Sub
 End Class
