@@ -64,6 +64,11 @@ Public Class RTBdoublebuff
     Public Shadows Property Rtf As String
         Get
             Dim s As String = MyBase.Rtf
+            ' Mono leaves the last braces of a run of text unescaped; the body after \pard holds no
+            ' groups, so every bare brace there but the closing one is text.
+            Dim body As Integer = s.IndexOf("\pard"), last As Integer = s.LastIndexOf("}"c)
+            If body >= 0 Then s = s.Substring(0, body) & Regex.Replace(s.Substring(body, last - body), "\\[\\{}]|[{}]",
+                Function(m As Match) If(m.Length = 1, "\" & m.Value, m.Value)) & s.Substring(last)
             If colors Is Nothing Then Return s
             Dim ours As String = colortable
             Dim table() As String = ours.Split(";"c)

@@ -66,6 +66,9 @@ Public Class EditorTests
         Assert.Equal(Colour(f, "instr"), ColorAt(f, 1))
         Assert.Equal(Colour(f, "comm"), ColorAt(f, 8))
         Assert.Equal(f.rtbcode.Text, f.txt.Replace(vbCr, vbLf))
+        ' Braces are text, also at the end of a line that later edits cut out and put back.
+        Type(f, vbCr & "ld a,{b} ; {x}" & vbCr & "nop")
+        Assert.Equal("ld a,5 ; load" & vbLf & ".org 100h" & vbLf & "ld a,{b} ; {x}" & vbLf & "nop", f.rtbcode.Text)
     End Sub
 
     <Fact>
