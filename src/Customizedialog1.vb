@@ -148,7 +148,7 @@ Public Class Customizedialog1
         If _opt.setfontstring(tbFont.Text) Then
             fontchg()
 
-            If cur < tbFont.TextLength Then
+            If cur <= tbFont.TextLength Then
                 tbFont.SelectionStart = cur
 
             End If

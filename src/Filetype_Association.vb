@@ -24,6 +24,7 @@ Module Filetype_Association
                     regKey.Close()
                     Return False
                 End If
+                regKey.Close()
             End If
 
             regKey = Registry.ClassesRoot.OpenSubKey(".asm")
@@ -85,8 +86,8 @@ Module Filetype_Association
         regKey = regKey.CreateSubKey("command")
         Dim sExe As String
         sExe = Application.ExecutablePath
-        ' %1 is replaced by the opened file's path.
-        regKey.SetValue("", """" & Application.ExecutablePath & """"" %1""")
+        ' %1 is replaced by the opened file's path: "exe" "%1".
+        regKey.SetValue("", """" & Application.ExecutablePath & """ ""%1""")
 
         ' regKey has moved down to shell\open\command, so the program ID key is reopened writable
         ' to add DefaultIcon.
@@ -110,7 +111,7 @@ Module Filetype_Association
         regKey = regKey.CreateSubKey("shell")
         regKey = regKey.CreateSubKey("open")
         regKey = regKey.CreateSubKey("command")
-        regKey.SetValue("", """" & Application.ExecutablePath & """"" %1""")
+        regKey.SetValue("", """" & Application.ExecutablePath & """ ""%1""")
 
         regKey = Registry.ClassesRoot
         regKey = regKey.OpenSubKey(csASM, RegistryKeyPermissionCheck.ReadWriteSubTree)
@@ -122,6 +123,7 @@ Module Filetype_Association
 
     ''' <summary>
     ''' Each step has its own Try, so a missing key or value does not stop the rest of the restore.
+    ''' Refused registry access is passed on, so that setstate returns False.
     ''' </summary>
     Private Sub setfalse()
         Dim regKey As RegistryKey
@@ -145,14 +147,14 @@ Module Filetype_Association
             End If
             ' DeleteValue throws when no backup exists, and the catch absorbs it.
             regKey.DeleteValue("ASM Editor Z80_Back")
-        Catch ex As Exception
+        Catch ex As Exception When Not (TypeOf ex Is UnauthorizedAccessException OrElse TypeOf ex Is Security.SecurityException)
         End Try
 Jump:
 
         Try
             ' A missing program ID key throws here and is ignored.
             Registry.ClassesRoot.DeleteSubKeyTree(csZ80)
-        Catch ex As Exception
+        Catch ex As Exception When Not (TypeOf ex Is UnauthorizedAccessException OrElse TypeOf ex Is Security.SecurityException)
         End Try
         'Restore backup of file extension associations...
         Try
@@ -168,12 +170,12 @@ Jump:
                 End If
             End If
             regKey.DeleteValue("ASM Editor ASM_Back")
-        Catch ex As Exception
+        Catch ex As Exception When Not (TypeOf ex Is UnauthorizedAccessException OrElse TypeOf ex Is Security.SecurityException)
         End Try
 Jump2:
         Try
             Registry.ClassesRoot.DeleteSubKeyTree(csASM)
-        Catch ex As Exception
+        Catch ex As Exception When Not (TypeOf ex Is UnauthorizedAccessException OrElse TypeOf ex Is Security.SecurityException)
         End Try
 
     End Sub

@@ -124,12 +124,11 @@ Module Module1
     End Function
 
     ''' <summary>
-    ''' Only the characters listed are escaped. The result matches defstr only as a whole line,
+    ''' Every regex metacharacter is escaped. The result matches defstr only as a whole line,
     ''' optionally followed by a ';' comment, so "a$+1" becomes "(^|\r)a\$\+1(\r|$|;)".
     ''' </summary>
     Public Function getregexforline(ByRef defstr As String) As String
-        Dim str As New System.Text.StringBuilder(defstr)
-        str.Replace("$", "\$").Replace(".", "\.").Replace("(", "\(").Replace(")", "\)").Replace("[", "\[").Replace("]", "\]").Replace("#", "\#").Replace("+", "\+").Replace("*", "\*")
+        Dim str As New System.Text.StringBuilder(Regex.Escape(defstr))
         str.Insert(0, "(^|\r)")
         str.Append("(\r|$|;)")
 
@@ -189,11 +188,11 @@ Module Module1
         SetScrollPos(ctrl.Handle, 0, CursorPosition.xScroll, True)
         ' SetScrollPos only moves the thumb, and the posted SB_THUMBPOSITION message makes the
         ' control scroll its content. The position goes in the high word, so 37 gives 4 + 37 *
-        ' 65536 = 2424836. A position of 32768 or more overflows Integer and throws. The messages
+        ' 65536 = 2424836; the shift keeps 32768 and more from overflowing Integer. The messages
         ' are posted, so scrolling happens after this method returns.
-        PostMessageA(ctrl.Handle, WM_HSCROLL, SB_THUMBPOSITION + &H10000 * CursorPosition.xScroll, 0)
+        PostMessageA(ctrl.Handle, WM_HSCROLL, SB_THUMBPOSITION + (CursorPosition.xScroll << 16), 0)
         SetScrollPos(ctrl.Handle, 1, CursorPosition.yScroll, True)
-        PostMessageA(ctrl.Handle, WM_VSCROLL, SB_THUMBPOSITION + &H10000 * CursorPosition.yScroll, 0)
+        PostMessageA(ctrl.Handle, WM_VSCROLL, SB_THUMBPOSITION + (CursorPosition.yScroll << 16), 0)
     End Sub
 
     Private Declare Function GetScrollPos Lib "user32.dll" ( _

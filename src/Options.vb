@@ -150,7 +150,7 @@ Public Class Options
                 ' Starts True and a rejected workpath clears it, so the result reports whether the
                 ' stored path was accepted.
                 _bRet = True
-                Dim fileread As System.IO.Stream = settingsinfo.Open(IO.FileMode.Open)
+                Dim fileread As System.IO.Stream = settingsinfo.Open(IO.FileMode.Open, IO.FileAccess.Read)
                 Try
                     Dim xmlreadero As XmlReader = XmlReader.Create(fileread)
                     While xmlreadero.Read

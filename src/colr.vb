@@ -45,7 +45,7 @@ Public Class colr
     End Sub
 
     Private Sub creatertfrgb()
-        If _rtfrgbold IsNot Nothing Then _rtfrgbold = _rtfrgb
+        If _rtfrgb IsNot Nothing Then _rtfrgbold = _rtfrgb
         ' For example, 255:0:16 gives \red255\green0\blue16;
         _rtfrgb = "\red" & _iRed & "\green" & _iGreen & "\blue" & _iBlue & ";"
     End Sub

@@ -23,7 +23,8 @@ Public Class ctrl
     End Sub
 
     ''' <summary>
-    ''' Two Nothing values compare equal; exactly one Nothing compares unequal.
+    ''' Two Nothing values compare equal; exactly one Nothing compares unequal. Two controls are
+    ''' equal when their pointer and type are.
     ''' </summary>
     Public Shared Operator =(ByVal ctrl1 As ctrl, ByVal ctrl2 As ctrl) As Boolean
         Dim ctrl1null, ctrl2null As Boolean
@@ -37,6 +38,7 @@ Public Class ctrl
             End If
         End If
         If ctrl1null = True Or ctrl2null = True Then Return False
+        Return ctrl1.pointer = ctrl2.pointer AndAlso ctrl1.type = ctrl2.type
     End Operator
 
     ''' <summary>
@@ -67,7 +69,7 @@ Public Class ctrl
     End Operator
 
     Public Shared Operator <>(ByVal ctrl1 As ctrl, ByVal type As types) As Boolean
-        If ctrl1.type = type Then Return False
+        If ctrl1 = type Then Return False
         Return True
     End Operator
 

@@ -112,10 +112,11 @@ Friend Module print
 
         Dim draw As Integer
 
+        ' A non-zero wParam renders the range; zero only measures it.
         If bPrint = True Then
-            draw = 0
-        Else
             draw = 1
+        Else
+            draw = 0
         End If
 
         Dim wParam As IntPtr

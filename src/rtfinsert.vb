@@ -214,7 +214,8 @@ Module rtfinsert
                     textend = text.Length
                 End If
                 If endposrtf = -1 Then
-                    endposrtf = InStrRev(rtf, parexp)
+                    ' There is no \par after the line, so the markup ends before the closing brace.
+                    endposrtf = InStrRev(rtf, "}") - 1
                 End If
             End If
         End Sub

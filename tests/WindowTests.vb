@@ -117,6 +117,7 @@ Public Class WindowTests
         Dim seen As New List(Of String)
         Dim captions As New List(Of String)
         Dim associated As New List(Of Boolean)
+        Dim commands As New List(Of Object)
         WhenShown(Function(form) TypeOf form Is Preferences,
                   Sub(form)
                       Dim d As Preferences = CType(form, Preferences)
@@ -125,6 +126,7 @@ Public Class WindowTests
                           captions.Add(d.btAss.Text)
                           associated.Add(Registry.ClassesRoot.OpenSubKey(".z80") IsNot Nothing AndAlso
                                          Registry.ClassesRoot.OpenSubKey("ASM Editor Z80\shell\open\command") IsNot Nothing)
+                          If associated(i - 1) Then commands.Add(Registry.ClassesRoot.OpenSubKey("ASM Editor Z80\shell\open\command").GetValue(""))
                       Next
                       d.tbWorkpath.Text = TempFolder()
                       d.btNew.PerformClick()
@@ -137,6 +139,8 @@ Public Class WindowTests
             Assert.Single(seen)
             Assert.Equal("nop;3", IO.File.ReadAllText(newdoc))
             Assert.NotEqual(associated(0), associated(1))
+            ' The shell hands the opened file on as one quoted argument.
+            Assert.Equal("""" & Application.ExecutablePath & """ ""%1""", Assert.Single(commands))
             For i As Integer = 0 To 1
                 Assert.Equal(If(associated(i), "Remove Association with .Z80 and .asm Files", "Associate with .Z80 and .asm Files"), captions(i))
             Next
