@@ -4,8 +4,8 @@ Module Module1
     Public form As Form1
 
     Private Const WM_SETREDRAW As Integer = &HB
-    Private Const SBS_HORZ As Integer = &H0
-    Private Const SBS_VERT As Integer = &H1
+    Private Const SB_HORZ As Integer = &H0
+    Private Const SB_VERT As Integer = &H1
     Private Const WM_VSCROLL As Integer = &H115
     Private Const WM_HSCROLL As Integer = &H114
     Private Const SB_THUMBPOSITION As Integer = 4
@@ -178,20 +178,19 @@ Module Module1
     End Function
 
     Public Sub saveScroll(ByRef ctrl As Control)
-        ' Bar 0 is horizontal and bar 1 vertical, the values of SBS_HORZ and SBS_VERT.
-        CursorPosition.xScroll = GetScrollPos(ctrl.Handle, 0)
-        CursorPosition.yScroll = GetScrollPos(ctrl.Handle, 1)
+        CursorPosition.xScroll = GetScrollPos(ctrl.Handle, SB_HORZ)
+        CursorPosition.yScroll = GetScrollPos(ctrl.Handle, SB_VERT)
     End Sub
 
     Public Sub restoreScroll(ByRef ctrl As Control)
         'restores the scroll postition
-        SetScrollPos(ctrl.Handle, 0, CursorPosition.xScroll, True)
+        SetScrollPos(ctrl.Handle, SB_HORZ, CursorPosition.xScroll, True)
         ' SetScrollPos only moves the thumb, and the posted SB_THUMBPOSITION message makes the
         ' control scroll its content. The position goes in the high word, so 37 gives 4 + 37 *
         ' 65536 = 2424836; the shift keeps 32768 and more from overflowing Integer. The messages
         ' are posted, so scrolling happens after this method returns.
         PostMessageA(ctrl.Handle, WM_HSCROLL, SB_THUMBPOSITION + (CursorPosition.xScroll << 16), 0)
-        SetScrollPos(ctrl.Handle, 1, CursorPosition.yScroll, True)
+        SetScrollPos(ctrl.Handle, SB_VERT, CursorPosition.yScroll, True)
         PostMessageA(ctrl.Handle, WM_VSCROLL, SB_THUMBPOSITION + (CursorPosition.yScroll << 16), 0)
     End Sub
 
