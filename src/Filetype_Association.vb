@@ -84,8 +84,6 @@ Module Filetype_Association
         regKey = regKey.CreateSubKey("shell")
         regKey = regKey.CreateSubKey("open")
         regKey = regKey.CreateSubKey("command")
-        Dim sExe As String
-        sExe = Application.ExecutablePath
         ' %1 is replaced by the opened file's path: "exe" "%1".
         regKey.SetValue("", """" & Application.ExecutablePath & """ ""%1""")
 

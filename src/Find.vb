@@ -157,7 +157,6 @@ Public Class Find
                 ' nothing is replaced and 0 is returned.
                 If .rtbcode.SelectedText = sSel Then
                     Dim iSel As Integer = .rtbcode.SelectionStart
-                    Dim iLen As Integer = .rtbcode.SelectionLength
                     If cbcase.Checked Then CMP = CompareMethod.Binary Else CMP = CompareMethod.Text
                     Dim sb As New System.Text.StringBuilder(sSel)
 

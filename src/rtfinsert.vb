@@ -26,12 +26,6 @@ Module rtfinsert
         End If
         rtbposinst.getpositions(restoftext, strt, selectionstart, str = vbCr,
                                 amountremovedstart = -1, amountremovedend = 1)
-        If str.Length > 0 Then
-            Dim rtfstart As String = (Left(strt, rtbposinst.startposrtf))
-            Dim rtfend As String = strt.Substring(rtbposinst.endposrtf)
-            Dim rtfline As New rtfandline(rtfstart, rtfend, "")
-            rtfstart = rtfline.rtfstart
-        End If
         ' Backspace at the very start, or Delete at the very end, of the region has nothing to
         ' remove.
         If selectionstart = 0 OrElse selectionstart = rtbposinst.textstart Then
@@ -46,16 +40,14 @@ Module rtfinsert
         ' is not passed to defremover.
         If str <> vbCr Then
             For Each line As String In Startchars.Split(vbLf)
-                Dim l As String = line
-                If form.deflines.Contains(l) Then
-                    form.defremover(l)
+                If form.deflines.Contains(line) Then
+                    form.defremover(line)
                 End If
             Next
         ElseIf selectionstart <> rtbposinst.textend Then
             For Each line As String In Startchars.Split(vbLf)
-                Dim l As String = line
-                If form.deflines.Contains(l) Then
-                    form.defremover(l)
+                If form.deflines.Contains(line) Then
+                    form.defremover(line)
                 End If
             Next
         End If
@@ -343,13 +335,10 @@ Module rtfinsert
 
                 Dim startchars As String = (text.Substring(rtbposinst.textstart, rtbposfinish.textend - rtbposinst.textstart))
 
-                Dim newrtf As String = (rtf.Substring(rtbposinst.startposrtf, rtbposfinish.endposrtf - rtbposinst.startposrtf))
-
                 rtf = Left(rtf, rtbposinst.startposrtf) & "\par" & rtf.Substring(rtbposfinish.endposrtf)
                 For Each line As String In startchars.Split(vbLf)
-                    Dim l As String = line
-                    If form.deflines.Contains(l) Then
-                        form.defremover(l)
+                    If form.deflines.Contains(line) Then
+                        form.defremover(line)
                     End If
                 Next
 
