@@ -202,11 +202,11 @@ Public Class Form1
 
     Private Sub undo()
         If undolist.Count = 0 Then Exit Sub
-        Dim step1 As undoelement = undolist.Pop
+        Dim undostep As undoelement = undolist.Pop
         lastundo = undotypes.others
         stopredraw(rtbcode)
-        rtbcode.Rtf = step1.rtf
-        rtbcode.Select(step1.selectionstart, step1.selectionlength)
+        rtbcode.Rtf = undostep.rtf
+        rtbcode.Select(undostep.selectionstart, undostep.selectionlength)
         startredraw(rtbcode)
         txt = rtbcode.Text
         defscan(txt.Split(vbLf), True)
