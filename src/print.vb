@@ -173,11 +173,13 @@ Public Class printdocumentrtb
 
         rtb.SelectionLength = 1
 
-        For i = 0 To rtb.TextLength - 1
+        Dim text As String = rtb.Text
+
+        For i = 0 To text.Length - 1
 
             rtb.SelectionStart = i
 
-            Dim c As String = rtb.Text(i)
+            Dim c As String = text(i)
 
             If c = vbLf Then
                 x = e.MarginBounds.Left
