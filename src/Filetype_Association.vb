@@ -145,14 +145,14 @@ Module Filetype_Association
             End If
             ' DeleteValue throws when no backup exists, and the catch absorbs it.
             regKey.DeleteValue("ASM Editor Z80_Back")
-        Catch ex As Exception When Not (TypeOf ex Is UnauthorizedAccessException OrElse TypeOf ex Is Security.SecurityException)
+        Catch ex As Exception When Not refused(ex)
         End Try
 Jump:
 
         Try
             ' A missing program ID key throws here and is ignored.
             Registry.ClassesRoot.DeleteSubKeyTree(csZ80)
-        Catch ex As Exception When Not (TypeOf ex Is UnauthorizedAccessException OrElse TypeOf ex Is Security.SecurityException)
+        Catch ex As Exception When Not refused(ex)
         End Try
         'Restore backup of file extension associations...
         Try
@@ -168,14 +168,18 @@ Jump:
                 End If
             End If
             regKey.DeleteValue("ASM Editor ASM_Back")
-        Catch ex As Exception When Not (TypeOf ex Is UnauthorizedAccessException OrElse TypeOf ex Is Security.SecurityException)
+        Catch ex As Exception When Not refused(ex)
         End Try
 Jump2:
         Try
             Registry.ClassesRoot.DeleteSubKeyTree(csASM)
-        Catch ex As Exception When Not (TypeOf ex Is UnauthorizedAccessException OrElse TypeOf ex Is Security.SecurityException)
+        Catch ex As Exception When Not refused(ex)
         End Try
 
     End Sub
+
+    Private Function refused(ByVal ex As Exception) As Boolean
+        Return TypeOf ex Is UnauthorizedAccessException OrElse TypeOf ex Is Security.SecurityException
+    End Function
 
 End Module
